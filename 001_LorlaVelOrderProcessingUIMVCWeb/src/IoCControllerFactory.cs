@@ -1,0 +1,24 @@
+using System;
+using System.Web.Mvc;
+using StructureMap;
+
+namespace LorlaVel.OrderProcessing.UI.MVCWeb
+{
+    public class IoCControllerFactory : DefaultControllerFactory
+    {
+
+        protected override IController GetControllerInstance(System.Type controllerType)
+        {
+            try
+            {
+                return (IController)ObjectFactory.GetInstance(controllerType);
+            }
+            catch (Exception)
+            {
+                System.Diagnostics.Debug.WriteLine(ObjectFactory.WhatDoIHave());
+                throw;
+            }
+        }
+
+    }
+}
