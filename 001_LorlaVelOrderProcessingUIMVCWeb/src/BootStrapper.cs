@@ -23,7 +23,7 @@ namespace LorlaVel.OrderProcessing.UI.MVCWeb
         public class ServiceRegistry : Registry
         {
 
-            protected override void configure()
+            public ServiceRegistry()
             {
 
                 ForRequestedType<IProductRepository>()

@@ -7,7 +7,7 @@ namespace LorlaVel.OrderProcessing.UI.MVCWeb
     public class IoCControllerFactory : DefaultControllerFactory
     {
 
-        protected override IController GetControllerInstance(System.Type controllerType)
+        protected override IController GetControllerInstance(System.Web.Routing.RequestContext requestContext, System.Type controllerType)
         {
             try
             {

@@ -131,21 +131,21 @@ namespace LorlaVel.OrderProcessing.UI.MVCWeb
         public OrderStatus FindOrderStatusFrom(string Status)
         {
 
-            if (Status == OrderStatus.Incomplete.ToString())
+            if (Status == OrderStatus.placed.ToString())
             {
-                return OrderStatus.Incomplete;
+                return OrderStatus.placed;
             }
-            else if (Status == OrderStatus.Placed.ToString())
+            else if (Status == OrderStatus.shipped.ToString())
             {
-                return OrderStatus.Placed;
+                return OrderStatus.shipped;
             }
-            else if (Status == OrderStatus.Completed.ToString())
+            else if (Status == OrderStatus.cancelled.ToString())
             {
-                return OrderStatus.Completed;
+                return OrderStatus.cancelled;
             }
             else
             {
-                return OrderStatus.Placed;
+                return OrderStatus.placed;
             }
 
         }

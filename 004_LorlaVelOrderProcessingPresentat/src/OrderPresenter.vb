@@ -36,9 +36,9 @@ Public Class OrderPresenter
         _view.Order = order
         _view.CancelOrderButtonVisible = order.CanCancel
         _view.ShipOrderButtonVisible = order.CanProcess
-        ' The stock warning appears only for orders that are still Received and lack stock. It
+        ' The stock warning appears only for orders that are still placed and lack stock. It
         ' goes through ErrorMessage after the buttons are set.
-        If order.Status = OrderStatus.Received And Not order.HaveEnoughStockToProcess Then
+        If order.Status = OrderStatus.placed And Not order.HaveEnoughStockToProcess Then
             _view.ErrorMessage("We don't have enough stock to fulfill this order.")
         End If
     End Sub

@@ -45,4 +45,38 @@ Imports LorlaVel.OrderProcessing.Infrastructure
 
     End Sub
 
+    <Test()> Public Sub Adding_The_Same_Product_Twice_Gives_One_Item_With_Qty_2()
+        Dim Order As New Order
+        Dim PinkHat As New Product
+        PinkHat.Price = 10
+        Order.Add(PinkHat)
+        PinkHat.Price = 20
+        Order.Add(PinkHat)
+
+        Assert.AreEqual(1, Order.Items.Count)
+        Assert.AreEqual(2, Order.Items(0).Qty)
+        Assert.AreEqual(10D, Order.Items(0).Price)
+    End Sub
+
+    <Test()> Public Sub A_Cancelled_Order_Cannot_Be_Cancelled_Or_Processed()
+        Dim Order As New Order
+        Order.Cancel()
+
+        Assert.AreEqual(OrderStatus.cancelled, Order.Status)
+        Assert.Throws(Of InvalidOperationException)(Sub() Order.Cancel())
+        Assert.Throws(Of InvalidOperationException)(Sub() Order.Process())
+    End Sub
+
+    <Test()> Public Sub An_Order_Lists_Its_Items_Broken_Rules_With_Its_Own()
+        Dim Order As New Order
+        ' A product priced 0 is valid, but an item priced 0 is not.
+        Order.Add(New Product)
+
+        Dim Rules As IList(Of BrokenRule) = Order.GetBrokenRules
+        Assert.IsTrue(Rules.Any(Function(r) r.RelatesToProperty = "Price" And r.Rule = "The price of a product must be greater than 0."))
+        Assert.IsTrue(Rules.Any(Function(r) r.RelatesToProperty = "Customer"))
+        Assert.IsTrue(Rules.Any(Function(r) r.RelatesToProperty = "DespatchAddress"))
+        Assert.AreEqual(3, Order.GetBrokenRules.Count)
+    End Sub
+
 End Class

@@ -1,0 +1,5 @@
+Imports LorlaVel.OrderProcessing.Infrastructure
+
+Public Interface ICustomerRepository
+    Inherits IRepository(Of Customer)
+End Interface

@@ -1,0 +1,5 @@
+Imports LorlaVel.OrderProcessing.Infrastructure
+
+Public Interface IProductRepository
+    Inherits IRepository(Of Product)
+End Interface

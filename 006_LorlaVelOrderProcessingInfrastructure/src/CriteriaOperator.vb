@@ -1,0 +1,4 @@
+Public Enum CriteriaOperator
+    BeginsWith
+    Equals
+End Enum
