@@ -1,0 +1,1 @@
+<%@ Application Inherits="LorlaVel.OrderProcessing.UI.MVCWeb.MvcApplication" Language="C#" %>

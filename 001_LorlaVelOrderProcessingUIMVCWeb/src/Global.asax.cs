@@ -1,0 +1,18 @@
+using System.Web;
+using System.Web.Mvc;
+using System.Web.Routing;
+
+namespace LorlaVel.OrderProcessing.UI.MVCWeb
+{
+    public class MvcApplication : HttpApplication
+    {
+
+        protected void Application_Start()
+        {
+            RouteTable.Routes.MapRoute("Default", "{controller}/{action}/{id}", new { controller = "Home", action = "Index", id = "" });
+            ControllerBuilder.Current.SetControllerFactory(new IoCControllerFactory());
+            BootStrapper.ConfigureStructureMap();
+        }
+
+    }
+}
