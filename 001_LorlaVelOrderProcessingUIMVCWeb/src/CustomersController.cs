@@ -119,7 +119,7 @@ namespace LorlaVel.OrderProcessing.UI.MVCWeb
                 }
                 ControllerHelpers.AddRuleViolations(ModelState, errors);
                 if (badAddress == true) customer.Address = new NullAddress();
-                return View("CustomerDetailEdit", customer);
+                return View("CustomerAdd", customer);
             }
 
         }

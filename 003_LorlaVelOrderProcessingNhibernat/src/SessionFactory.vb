@@ -8,6 +8,7 @@ Public Class SessionFactory
 #Region " Private variables & methods "
 
     Private Shared _SessionFactory As ISessionFactory
+    Private Shared ReadOnly _Lock As New Object
 
     Private Shared Sub Init()
         Dim lConfig As New Configuration
@@ -22,10 +23,12 @@ Public Class SessionFactory
 #End Region
 
     Public Shared Function GetSessionFactory() As ISessionFactory
-        ' Built on first use, then shared by every caller.
-        If _SessionFactory Is Nothing Then
-            Init()
-        End If
+        ' Built on first use, then shared by every caller; the lock lets only one caller build it.
+        SyncLock _Lock
+            If _SessionFactory Is Nothing Then
+                Init()
+            End If
+        End SyncLock
         Return _SessionFactory
     End Function
 

@@ -84,6 +84,11 @@ Public Class ProductPresenter
     Public Sub SaveProduct()
 
         Dim productToSave As Product = GetSelectedProduct()
+        If productToSave Is Nothing Then
+            clearInfoAndErrorMessages()
+            _view.ErrorMessage(String.Format("Could not find details from Product with Id of {0}.", _view.ProductId))
+            Return
+        End If
 
         ' Fields are copied onto the product before validation, so the broken rules reflect
         ' what the user typed.

@@ -67,6 +67,21 @@ Imports LorlaVel.OrderProcessing.Infrastructure
         Assert.AreEqual(OrderStatus.cancelled, GetService(Of IOrderService).FindBy(Order.Id).Status)
     End Sub
 
+    <Test()> Public Sub Callers_At_The_Same_Time_Share_One_Session_Factory()
+        UnbindSession()
+        GetType(NhibernateRepository.SessionFactory).GetField("_SessionFactory", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
+        Dim Factories(3) As NHibernate.ISessionFactory
+        Dim Threads As New List(Of Threading.Thread)
+        For i As Integer = 0 To 3
+            Dim n As Integer = i
+            Threads.Add(New Threading.Thread(Sub() Factories(n) = NhibernateRepository.SessionFactory.GetSessionFactory))
+        Next
+        Threads.ForEach(Sub(t) t.Start())
+        Threads.ForEach(Sub(t) t.Join())
+        BindSession()
+        Assert.AreEqual(1, Factories.Distinct.Count)
+    End Sub
+
     <Test()> Public Sub Saving_An_Order_Changed_By_Another_Session_Throws_ConcurrencyException()
         Dim Placed As Order = PlaceOrder(SaveProduct("Hat", 20D, 1))
         NewSession()

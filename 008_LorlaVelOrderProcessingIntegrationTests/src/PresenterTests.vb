@@ -151,7 +151,12 @@ End Class
         Assert.AreEqual("After", GetService(Of IProductService).FindBy(Product.Id).Name)
 
         View = ViewOf(Guid.NewGuid)
-        Call New ProductPresenter(View).Display()
-        Assert.AreEqual(String.Format("Could not find details from Product with Id of {0}.", View.Id), View.LastError)
+        Presenter = New ProductPresenter(View)
+        Presenter.Display()
+        Dim NotFound As String = String.Format("Could not find details from Product with Id of {0}.", View.Id)
+        Assert.AreEqual(NotFound, View.LastError)
+        View.LastError = Nothing
+        Presenter.SaveProduct()
+        Assert.AreEqual(NotFound, View.LastError)
     End Sub
 End Class
