@@ -126,12 +126,9 @@ namespace LorlaVel.OrderProcessing.UI.MVCWeb
 
         private void Update(Customer Customer)
         {
-            Customer cust = Customer;
-
-            cust.Name = Request.Form["Name"];
-            cust.Email = Request.Form["Email"];
-            Address TheAddress = new Address(Request.Form["Street"], Request.Form["City"], Request.Form["County"], Request.Form["PostCode"]);
-            cust.Address = TheAddress;
+            Customer.Name = Request.Form["Name"];
+            Customer.Email = Request.Form["Email"];
+            Customer.Address = new Address(Request.Form["Street"], Request.Form["City"], Request.Form["County"], Request.Form["PostCode"]);
 
         }
 

@@ -20,8 +20,7 @@ Public Class ProductListPresenter
     Public Sub Display()
         clearInfoAndErrorMessages()
 
-        Dim Products As List(Of Product) = _ProductService.FindAll()
-        _View.Products = Products
+        _View.Products = _ProductService.FindAll()
     End Sub
 
     Public Sub RemoveProductBy(ByVal ProductId As Guid)
