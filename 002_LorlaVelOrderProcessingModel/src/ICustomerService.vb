@@ -5,5 +5,5 @@ Public Interface ICustomerService
     Function FindAll() As List(Of Customer)
     Function FindBy(ByVal Id As Guid) As Customer
     Sub Save(ByVal Customer As Customer)
-    Sub Remove(ByVal Cusomer As Customer)
+    Sub Remove(ByVal Customer As Customer)
 End Interface

@@ -23,16 +23,16 @@ Public Class ProductPresenter
 
         ' Must run before setButtonText and setTitleText, because it sets _mode and both of
         ' them read it.
-        Dim _SelectedProduct As Product = GetSelectedProduct()
+        Dim product As Product = GetSelectedProduct()
 
         clearInfoAndErrorMessages()
         setButtonText()
         setTitleText()
 
-        If _SelectedProduct Is Nothing Then
+        If product Is Nothing Then
             _view.ErrorMessage(String.Format("Could not find details from Product with Id of {0}.", _view.ProductId))
         Else
-            UpdateView(_SelectedProduct)
+            UpdateView(product)
         End If
 
     End Sub
